@@ -4,4 +4,4 @@ set -euo pipefail
 source "$(dirname "$0")/setup.sh"
 cd "$ROOT"
 dotnet build PelroRex.sln
-dotnet test tests/Tests.vbproj --no-build
+timeout 30m dotnet test tests/Tests.vbproj --no-build

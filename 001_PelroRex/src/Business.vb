@@ -201,8 +201,8 @@ Public Class Business
                 End If
         End Select
 
-        ' An empty mail field gives Nothing, so callers must handle a missing recipient.
-        If Not String.IsNullOrEmpty(m.Rows(0)(0)) Then
+        ' An empty or NULL mail field gives Nothing, so callers must handle a missing recipient.
+        If Not String.IsNullOrEmpty(m.Rows(0)(0).ToString) Then
             Return m.Rows(0)(0).ToString
         End If
         Return Nothing

@@ -34,7 +34,9 @@ Public Class Mail
 			Catch ex As Exception
 			End Try
 
-			Dim m As New MailMessage(absender, emfaenger(0), betreff, Nothing)
+			' The body is empty, not Nothing: Mono's SmtpClient sends a lone alternate view of a
+			' message without body as the body and drops its linked resources.
+			Dim m As New MailMessage(absender, emfaenger(0), betreff, "")
 			For Each item In emfaenger
 				If m.To.Contains(New MailAddress(item)) = False Then
 					m.To.Add(New MailAddress(item))
