@@ -3,7 +3,7 @@
 # and a MariaDB server on 127.0.0.1:3306 with the mailer's schema in the database pelrorex.
 set -euo pipefail
 ROOT=$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)
-export DEBIAN_FRONTEND=noninteractive MONO_IOMAP=all
+export DEBIAN_FRONTEND=noninteractive MONO_IOMAP=all PATH="$PATH:/usr/sbin:/sbin"
 
 missing=()
 command -v mono >/dev/null || missing+=(mono-complete)
