@@ -24,6 +24,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ExeConfigPresetsNoUserSettings()
+        ' Mono's settings provider saves an empty userSettings when the exe's config presets them.
+        Assert.DoesNotContain("<userSettings>", File.ReadAllText(GetType(Form1).Assembly.Location & ".config"))
+    End Sub
+
+    <Fact>
     Public Sub TemplatesAreListedForOneKindOnly()
         Vorlage("auftrag", "Angebot.rtf", "")
         Vorlage("auftrag", "Notiz.txt", "")
