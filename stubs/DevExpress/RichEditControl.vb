@@ -142,10 +142,7 @@ Namespace XtraRichEdit
                             absatz.Append(Bild)
                         End If
                     End If
-                ElseIf name = "br" OrElse (schliesst AndAlso Regex.IsMatch(name, "^(p|div|h[1-6]|li|tr|pre|blockquote|table)$")) Then
-                    absaetze.Add(absatz.ToString().TrimEnd())
-                    absatz.Clear()
-                ElseIf Not schliesst AndAlso absatz.Length > 0 AndAlso Regex.IsMatch(name, "^(p|div|h[1-6]|li|tr|pre|blockquote|table)$") Then
+                ElseIf name = "br" OrElse ((schliesst OrElse absatz.Length > 0) AndAlso Regex.IsMatch(name, "^(p|div|h[1-6]|li|tr|pre|blockquote|table)$")) Then
                     absaetze.Add(absatz.ToString().TrimEnd())
                     absatz.Clear()
                 End If
