@@ -47,4 +47,12 @@ Public Class MailWatcherTests
         Assert.Empty(empfaenger.Mails)
     End Sub
 
+    <Fact>
+    Public Sub LoneCloseEndsWithoutException()
+        Dim watcher As New MailWatcher({"close"})
+        watcher.Show()
+        Application.DoEvents()
+        Assert.True(watcher.IsDisposed)
+    End Sub
+
 End Class

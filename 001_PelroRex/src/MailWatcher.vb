@@ -24,7 +24,7 @@ Public Class MailWatcher
 
     Private Sub MailWatcher_Load(sender As Object, e As EventArgs) Handles Me.Load
         If commandLineArgs.Last = "close" Then
-            Close()
+            BeginInvoke(New MethodInvoker(AddressOf Close))
         Else
             sendMail()
         End If
