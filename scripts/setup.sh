@@ -9,6 +9,7 @@ missing=()
 command -v mono >/dev/null || missing+=(mono-complete)
 command -v Xvfb >/dev/null || missing+=(xvfb)
 command -v mariadbd >/dev/null || missing+=(mariadb-server)
+command -v xdotool >/dev/null || missing+=(xdotool)
 if [ ${#missing[@]} -gt 0 ]; then
   apt-get update -qq
   apt-get install -y -qq "${missing[@]}" >/dev/null

@@ -60,6 +60,27 @@ Public Class Form1Tests
         art.IsOn = False
         Business.OpenFile(datei, editor, betreff, liste, aufruf, art)
         Assert.EndsWith(" 1 Info.rtf auftrag", aufruf.Text)
+
+        liste.SelectedIndex = -1
+        Business.OpenFile(datei, editor, betreff, liste, aufruf, art)
+        Assert.Equal("Ihre Information", betreff.Text)
+    End Sub
+
+    <Fact>
+    Public Sub NewTemplateKeepsAnExistingOneAndCancelCreatesNone()
+        Dim neu As String = Path.Combine(Application.StartupPath, "Vorlagen", "auftrag", "Vorlage.rtf")
+        Dim ohneName As String = Path.Combine(Application.StartupPath, "Vorlagen", "auftrag", ".rtf")
+        File.Delete(neu)
+        File.Delete(ohneName)
+        Beantworte(True, Sub() Business.CreateNewMailVorlage("auftrag", "rtf"))
+        Assert.True(File.Exists(neu))
+
+        File.WriteAllText(neu, "{\rtf1 Inhalt}")
+        Beantworte(True, Sub() Business.CreateNewMailVorlage("auftrag", "rtf"))
+        Assert.Equal("{\rtf1 Inhalt}", File.ReadAllText(neu))
+
+        Beantworte(False, Sub() Business.CreateNewMailVorlage("auftrag", "rtf"))
+        Assert.False(File.Exists(ohneName))
     End Sub
 
     <Fact>

@@ -38,15 +38,19 @@ Public Class MailViewerTests
             Assert.DoesNotContain("#-#", fenster.RichEditControl1.Text)
             Assert.DoesNotContain("Rechnung K-501", fenster.RichEditControl1.Text)
 
-            fenster.TokenCC.EditValue = "cc@example.com"
             fenster.TokenBcc.EditValue = "bcc@example.com"
             fenster.Show()
+            fenster.TokenCC.Text = "CC@Example.com"
+            fenster.ValidateChildren()
+            Dim ablegen = GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            ablegen.Invoke(fenster.TokenAnhang, {New DragEventArgs(New DataObject(DataFormats.Text, "Text"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)})
+            Assert.Equal("rechnung701.pdf", fenster.TokenAnhang.EditValue)
             fenster.BtnSendMail.PerformClick()
         End Using
 
         Assert.Equal("0,OK", MailInfo())
         Dim mail As EmpfangeneMail = Assert.Single(empfaenger.Mails)
-        Assert.Equal({"kunde501@example.com", "cc@example.com", "bcc@example.com"}, mail.Empfaenger)
+        Assert.Equal({"kunde501@example.com", "CC@Example.com", "bcc@example.com"}, mail.Empfaenger)
         Assert.Contains("Subject: Rechnung K-501", mail.Text)
         Assert.Contains("filename=rechnung701.pdf", mail.Text)
         Assert.Contains("<p>Guten Tag K-501,</p><p>Dokument [leer]</p><p><img src=""cid:Bild1.png""></p>", mail.Text)
@@ -63,6 +67,21 @@ Public Class MailViewerTests
         Assert.Equal("K-502", kundennummer)
         Assert.Null(Business.HoleEmailEmpfaenger(503, "adressen", kundennummer))
         Assert.Equal("K-503", kundennummer)
+        Assert.Null(Business.HoleEmailEmpfaenger(702, "auftrag", kundennummer))
+        Assert.Equal("", kundennummer)
+    End Sub
+
+    <Fact>
+    Public Sub StartWithoutSettingsAsksForThem()
+        Dim start As New ProcessStartInfo("mono", $"""{Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PelroRex.exe")}"" 701 Rechnung.html auftrag") With {.UseShellExecute = False}
+        start.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Using programm As Process = Process.Start(start)
+            Try
+                Assert.True(Fenster("Einstellungen fehlen"), "the settings error should show")
+            Finally
+                If Not programm.HasExited Then programm.Kill()
+            End Try
+        End Using
     End Sub
 
     <Fact>

@@ -63,4 +63,19 @@ Public Class ScannerTests
         Assert.Equal(archiviert.OrderBy(Function(d) d), liste.OrderBy(Function(d) d))
     End Sub
 
+    <Fact>
+    Public Sub UnreachableArchiveFolderGivesEmptyListFileAndCloses()
+        Dim config As String = Path.Combine(programmOrdner, "BriroVel.exe.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("""Archivpfad"" value=""""", $"""Archivpfad"" value=""{programmOrdner}/fehlt"""))
+        Using programm As Process = Starte("A2")
+            Try
+                Assert.True(Fenster("Pfad nicht erreichbar", "windowfocus --sync key Return"), "the box should show")
+                Assert.True(programm.WaitForExit(20000), "the program should close by itself")
+            Finally
+                If Not programm.HasExited Then programm.Kill()
+            End Try
+        End Using
+        Assert.Equal("", File.ReadAllText(Path.Combine(programmOrdner, "A2.txt")))
+    End Sub
+
 End Class

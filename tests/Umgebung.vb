@@ -35,12 +35,12 @@ Public Module Umgebung
         End Using
     End Sub
 
-    ''' <summary>Rows for the mail tests: order 701 of address 501, address 502, address 503 without e-mail.</summary>
+    ''' <summary>Rows for the mail tests: order 701 of address 501, order 702 without address, address 502, address 503 without e-mail.</summary>
     Public Sub TestdatenAnlegen()
         Ausfuehren("DELETE FROM auftrag", "DELETE FROM adressen", "DELETE FROM mandant", "DELETE FROM dokument",
                    "INSERT INTO mandant VALUES (1)",
                    "INSERT INTO adressen VALUES (501, 'K-501', 'kunde501@example.com', 1), (502, 'K-502', 'kunde502@example.com', 1), (503, 'K-503', NULL, 1)",
-                   "INSERT INTO auftrag VALUES (701, 501, 1)")
+                   "INSERT INTO auftrag VALUES (701, 501, 1), (702, 599, 1)")
     End Sub
 
     Public Function Vorlage(art As String, name As String, inhalt As String) As String
@@ -53,6 +53,35 @@ Public Module Umgebung
     Public Function MailInfo() As String
         Return File.ReadAllText(Path.Combine(Application.StartupPath, "MailInfo.info"))
     End Function
+
+    ''' <summary>Waits up to 30 s for a window of that title on the display and runs the xdotool
+    ''' commands given after it on the window; False when none shows.</summary>
+    Public Function Fenster(titel As String, Optional befehle As String = "") As Boolean
+        For versuch As Integer = 1 To 60
+            Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", $"search --name ""^{titel}$"" {befehle}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                xdotool.StandardOutput.ReadToEnd()
+                xdotool.WaitForExit()
+                If xdotool.ExitCode = 0 Then Return True
+            End Using
+            Threading.Thread.Sleep(500)
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Runs aktion and answers each modal dialog it opens: with the dialog's accept button
+    ''' where bestaetigen is set, else by closing it (Cancel).</summary>
+    Public Sub Beantworte(bestaetigen As Boolean, aktion As Action)
+        Using zeitgeber As New Timer With {.Interval = 200}
+            AddHandler zeitgeber.Tick,
+                Sub()
+                    For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                        If bestaetigen AndAlso dialog.AcceptButton IsNot Nothing Then dialog.AcceptButton.PerformClick() Else dialog.Close()
+                    Next
+                End Sub
+            zeitgeber.Start()
+            aktion()
+        End Using
+    End Sub
 
 End Module
 

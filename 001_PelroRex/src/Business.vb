@@ -114,9 +114,11 @@ Public Class Business
 
         'Name der Vorlage abfragen
         Dim dateiname As String = XtraInputBox.Show("Name der Vorlage:", Application.ProductName, "Vorlage")
+        If String.IsNullOrEmpty(dateiname) Then Return
 
-        'Datei erzeugen
-        File.Create(Path.Combine(Application.StartupPath, "Vorlagen", ordner, String.Format("{0}.{1}", dateiname, endung))).Dispose()
+        'Datei erzeugen, falls sie noch nicht existiert
+        Dim datei As String = Path.Combine(Application.StartupPath, "Vorlagen", ordner, String.Format("{0}.{1}", dateiname, endung))
+        If Not File.Exists(datei) Then File.Create(datei).Dispose()
 
         'Info an den Nutzer
         XtraMessageBox.Show(String.Format("Die Vorlage '{0}' wurde erstellt.", dateiname), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -180,13 +182,14 @@ Public Class Business
                 'adresse abfragen
                 If My.Settings.db_art = "MySQL" Then
                     ' The LEFT JOIN still returns a row for an order without an address, with
-                    ' empty columns. Rows(0) needs at least one row, so an unknown id throws here.
+                    ' NULL columns, which ToString turns into "". Rows(0) needs at least one row,
+                    ' so an unknown id throws here.
                     m = sql.SqlDt(String.Format("SELECT adressen.`E-Mail` AS Mail,adressen.nummer FROM auftrag LEFT OUTER JOIN adressen ON (adressen.adresse = auftrag.Adresse1) WHERE auftrag.auftrag= {0};", id), My.Settings.db_Connectionstring, My.Settings.db_art)
                     ' Column 1 is adressen.nummer and column 0 is Mail, as listed in the SELECT.
-                    kundennummer = m.Rows(0)(1)
+                    kundennummer = m.Rows(0)(1).ToString
                 Else
                     m = sql.SqlDt(String.Format("SELECT adressen.[E-Mail] AS Mail,adressen.nummer FROM auftrag LEFT OUTER JOIN adressen ON (adressen.adresse = auftrag.Adresse1) WHERE auftrag.auftrag = {0};", id), My.Settings.db_Connectionstring, My.Settings.db_art)
-                    kundennummer = m.Rows(0)(1)
+                    kundennummer = m.Rows(0)(1).ToString
                 End If
 
             Case "adressen"
@@ -194,10 +197,10 @@ Public Class Business
                 'Kundennummer zuweisen
                 If My.Settings.db_art = "MySQL" Then
                     m = sql.SqlDt(String.Format("SELECT adressen.`E-Mail` AS Mail,adressen.nummer FROM adressen WHERE adressen.adresse = {0};", id), My.Settings.db_Connectionstring, My.Settings.db_art)
-                    kundennummer = m.Rows(0)(1)
+                    kundennummer = m.Rows(0)(1).ToString
                 Else
                     m = sql.SqlDt(String.Format("SELECT adressen.[E-Mail] AS Mail,adressen.nummer FROM adressen WHERE adressen.adresse = {0};", id), My.Settings.db_Connectionstring, My.Settings.db_art)
-                    kundennummer = m.Rows(0)(1)
+                    kundennummer = m.Rows(0)(1).ToString
                 End If
         End Select
 
@@ -217,7 +220,7 @@ Public Class Business
     Public Shared Sub OpenFile(dateipath As String, RichEditControl1 As DevExpress.XtraRichEdit.RichEditControl, Textedit As TextEdit, lstbox As ListBoxControl, button As ButtonEdit, ts As ToggleSwitch)
 
         'Ausgewählte Vorlage in den DocEditor laden
-        If Not lstbox.SelectedItem.ToString = Nothing Then
+        If Not lstbox.SelectedItem?.ToString = Nothing Then
 
             'textbox leeren
             Textedit.Text = ""

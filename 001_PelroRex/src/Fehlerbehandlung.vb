@@ -23,14 +23,14 @@ Public Module Fehlerbehandlung
         CommandLineArgs = My.Application.CommandLineArgs
         log.Debug($"Übergebene Parameter:'{String.Join(",", CommandLineArgs.ToArray)}' ")
         'Zuerst Überprüfen, ob der Mailviewer aufgerufen wurde, dann wenn Kundennummer und Art übergeben wurde
-        If CommandLineArgs.Count > 1 Then
-            If Not String.IsNullOrEmpty(My.Settings.db_Connectionstring) Or
-                Not String.IsNullOrEmpty(My.Settings.db_art) Or
-                Not String.IsNullOrEmpty(My.Settings.absender) Or
-                Not String.IsNullOrEmpty(CStr(My.Settings.Mandant)) Or
-                Not String.IsNullOrEmpty(My.Settings.SMTPPassword) Or
-                Not String.IsNullOrEmpty(My.Settings.SMTPUsername) Or
-                Not String.IsNullOrEmpty(My.Settings.smtpserver) Or
+        If CommandLineArgs.Count > 2 Then
+            If Not String.IsNullOrEmpty(My.Settings.db_Connectionstring) AndAlso
+                Not String.IsNullOrEmpty(My.Settings.db_art) AndAlso
+                Not String.IsNullOrEmpty(My.Settings.absender) AndAlso
+                Not String.IsNullOrEmpty(CStr(My.Settings.Mandant)) AndAlso
+                Not String.IsNullOrEmpty(My.Settings.SMTPPassword) AndAlso
+                Not String.IsNullOrEmpty(My.Settings.SMTPUsername) AndAlso
+                Not String.IsNullOrEmpty(My.Settings.smtpserver) AndAlso
                 Not String.IsNullOrEmpty(My.Settings.db_art) Then
                 Dim customernumber As String = ""
                 Dim email As String
@@ -96,7 +96,7 @@ Public Module Fehlerbehandlung
             ' Several recipients separated by ";" are sent as one mail, and only the first subject
             ' entry is used.
             If mail.Contains(";") Then
-                Dim email_empfaenger As String() = mail.Split(";"c)
+                Dim email_empfaenger As String() = mail.Split(";"c).Where(Function(x) x.Trim <> "").ToArray
                 email.SendMail(My.Settings.smtpserver, My.Settings.absender, email_empfaenger, betreff(0), inhalt, anhang, Nothing, Nothing, visuals)
             Else
                 email.SendMail(My.Settings.smtpserver, My.Settings.absender, {mail}, betreff(0), inhalt, anhang, Nothing, Nothing, visuals)

@@ -95,7 +95,9 @@ Public Class Mail
 			client.Credentials = New System.Net.NetworkCredential(My.Settings.SMTPUsername, My.Settings.SMTPPassword)
 
 			Using client
-				client.Send(m)
+				Using m
+					client.Send(m)
+				End Using
 			End Using
 		Catch ex As Exception
 			log.Error(ex.Message, ex)

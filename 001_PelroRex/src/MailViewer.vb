@@ -27,7 +27,7 @@ Partial Public Class MailViewer
 
     Private email As New Mail
 
-    Private MailRegex As New Regex("^[-a-z0-9!#$%&'*+/=?^_`{|}~]+(?:\.[-a-z0-9!#$%&'*+/=?^_`{|}~]+)*@(?:[a-z0-9]([-a-z0-9]{0,61}[a-z0-9])?\.)*(?:aero|arpa|asia|biz|cat|com|coop|edu|gov|info|int|jobs|mil|mobi|museum|name|net|org|pro|tel|travel|[a-z][a-z])$", RegexOptions.Compiled)
+    Private MailRegex As New Regex("^[-a-z0-9!#$%&'*+/=?^_`{|}~]+(?:\.[-a-z0-9!#$%&'*+/=?^_`{|}~]+)*@(?:[a-z0-9]([-a-z0-9]{0,61}[a-z0-9])?\.)*(?:aero|arpa|asia|biz|cat|com|coop|edu|gov|info|int|jobs|mil|mobi|museum|name|net|org|pro|tel|travel|[a-z][a-z])$", RegexOptions.Compiled Or RegexOptions.IgnoreCase)
 
     Private Anhangliste As New List(Of String)
 
@@ -203,17 +203,17 @@ Partial Public Class MailViewer
 
     Private Sub TokenAnhang_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TokenAnhang.DragDrop
 
-        ' Only the first dropped file is added.
+        ' Only the first dropped file is added; other data than files gives no file list.
         Dim files As String() = e.Data.GetData(System.Windows.Forms.DataFormats.FileDrop, False)
 
-        AddToken(files(0), TokenAnhang, True)
+        If files IsNot Nothing Then AddToken(files(0), TokenAnhang, True)
 
     End Sub
 
     Private Sub RichEditControl1_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs)
         Dim files As String() = e.Data.GetData(System.Windows.Forms.DataFormats.FileDrop, False)
 
-        AddToken(files(0), TokenAnhang)
+        If files IsNot Nothing Then AddToken(files(0), TokenAnhang)
     End Sub
 
     Private Sub SetBetreffText()

@@ -47,7 +47,7 @@ Public Class MainForm
             Dim images As List(Of String) = ScanImages(".jpg", True, My.Settings.scan)
             'Ergebnis in Archivpfad ablegen
             Dim Exportpath As String = AppconfigHelper.ReadConfigValue("Archivpfad")
-            If Directory.Exists(Exportpath) = False Then MessageBox.Show($"Pfad für Dokumentenablage ist nicht erreichbar:{Environment.NewLine}{Exportpath}", "Pfad nicht erreichbar", MessageBoxButtons.OK, MessageBoxIcon.Error) : Exit Function
+            If Directory.Exists(Exportpath) = False Then MessageBox.Show($"Pfad für Dokumentenablage ist nicht erreichbar:{Environment.NewLine}{Exportpath}", "Pfad nicht erreichbar", MessageBoxButtons.OK, MessageBoxIcon.Error) : Return Ergebnis.ToArray
             For Each img In images
                 Dim exportPfad As String = Path.Combine(Exportpath, Path.GetFileName(img))
                 ' Without overwrite, File.Copy throws if a file of that name is already in the
