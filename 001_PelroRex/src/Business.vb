@@ -28,7 +28,7 @@ Public Class Business
 
                 'MSSQL integrated Security
                 Dim server As String
-                Dim databe As String
+                Dim database As String
 
                 ' The match keeps the trailing semicolon and only the key is stripped, so each
                 ' part ends in ";" and the format below needs no separators. Example: "Data
@@ -37,20 +37,20 @@ Public Class Business
                 server = Regex.Match(source, "Data Source=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Data Source=", "")
                 ' A value is found only if a semicolon follows it, so the last key in the file
                 ' must also end with ";".
-                databe = Regex.Match(source, "Initial Catalog=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Initial Catalog=", "")
-                Return String.Format("Server={0}Database={1}Trusted_Connection=yes;", server, databe)
+                database = Regex.Match(source, "Initial Catalog=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Initial Catalog=", "")
+                Return String.Format("Server={0}Database={1}Trusted_Connection=yes;", server, database)
             Else
                 'MSSQL custom Login
                 Dim server As String
-                Dim databe As String
+                Dim database As String
                 Dim userid As String
                 Dim pwd As String
 
                 server = Regex.Match(source, "Data Source=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Data Source=", "")
-                databe = Regex.Match(source, "Initial Catalog=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Initial Catalog=", "")
+                database = Regex.Match(source, "Initial Catalog=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Initial Catalog=", "")
                 userid = Regex.Match(source, "User ID=(.*?);", RegexOptions.IgnoreCase).Value.Replace("User ID=", "")
                 pwd = Regex.Match(source, "Password=(.*?);", RegexOptions.IgnoreCase).Value.Replace("Password=", "")
-                Return String.Format("Server={0}Database={1}User Id={2}Password={3}", server, databe, userid, pwd)
+                Return String.Format("Server={0}Database={1}User Id={2}Password={3}", server, database, userid, pwd)
 
             End If
         Else
@@ -61,17 +61,17 @@ Public Class Business
 
             'MySQL
             Dim server As String
-            Dim databe As String
+            Dim database As String
             Dim userid As String
             Dim pwd As String
 
             ' Same scheme as MSSQL: "SERVER=h;DATABASE=d;UID=u;PWD=p;" becomes
             ' "Server=h;Database=d;Uid=u;Pwd=p;".
             server = Regex.Match(source, "SERVER=(.*?);", RegexOptions.IgnoreCase).Value.Replace("SERVER=", "")
-            databe = Regex.Match(source, "DATABASE=(.*?);", RegexOptions.IgnoreCase).Value.Replace("DATABASE=", "")
+            database = Regex.Match(source, "DATABASE=(.*?);", RegexOptions.IgnoreCase).Value.Replace("DATABASE=", "")
             userid = Regex.Match(source, "UID=(.*?);", RegexOptions.IgnoreCase).Value.Replace("UID=", "")
             pwd = Regex.Match(source, "PWD=(.*?);", RegexOptions.IgnoreCase).Value.Replace("PWD=", "")
-            Return String.Format("Server={0}Database={1}Uid={2}Pwd={3}", server, databe, userid, pwd)
+            Return String.Format("Server={0}Database={1}Uid={2}Pwd={3}", server, database, userid, pwd)
 
         End If
     End Function
@@ -229,19 +229,19 @@ Public Class Business
             'Vorlage in Docviewer laden
             RichEditControl1.LoadDocument(dateipath)
             'Betreffzeile in Betreff übertragen
-            Dim re As List(Of String) = RichEditControl1.Text.Split(Convert.ToChar(vbCr)).ToList
+            Dim zeilen As List(Of String) = RichEditControl1.Text.Split(Convert.ToChar(vbCr)).ToList
 
             'Überprüfen, ob das Dokument mindestens zwei Zeilen enthält und die Vorlage somit einen Betreff entält
-            If re.Count >= 2 Then
+            If zeilen.Count >= 2 Then
 
                 'Parameterstring zusammenfügen
                 button.Text = GetCompleteParameter(lstbox, ts)
 
                 'Betreff von Dokument trennen
-                Textedit.Text = re(0)
+                Textedit.Text = zeilen(0)
                 ' The subject is the first paragraph, split at CR. ReplaceAll removes every
                 ' paragraph equal to that line, not just the first one.
-                RichEditControl1.Document.ReplaceAll(re(0) & vbNewLine, "", DevExpress.XtraRichEdit.API.Native.SearchOptions.None)
+                RichEditControl1.Document.ReplaceAll(zeilen(0) & vbNewLine, "", DevExpress.XtraRichEdit.API.Native.SearchOptions.None)
             Else
 
                 'Betreffparameter zurückschreiben
@@ -272,10 +272,10 @@ Public Class Business
                 RichEditControl1.LoadDocument(dateipath, DevExpress.XtraRichEdit.DocumentFormat.Html)
             Else
                 RichEditControl1.LoadDocument(dateipath, DevExpress.XtraRichEdit.DocumentFormat.Rtf)
-                Dim x As List(Of String) = RichEditControl1.Text.Split(Convert.ToChar(vbCr)).ToList
+                Dim zeilen As List(Of String) = RichEditControl1.Text.Split(Convert.ToChar(vbCr)).ToList
 
                 'Überprüfen, ob das Dokument mindestens zwei Zeilen enthält und die Vorlage somit einen Betreff entält
-                If x.Count < 2 Then
+                If zeilen.Count < 2 Then
 
                     'Betreffparameter zurückschreiben
                     RichEditControl1.Text = ""
