@@ -83,7 +83,7 @@ Partial Public Class MailViewer
 
             Try
                 ' Cuts everything from the first "#-#" to the end. This must run after the
-                ' attachments are read at 76. If there is no marker, IndexOf returns -1, Substring
+                ' attachments are read above. If there is no marker, IndexOf returns -1, Substring
                 ' throws and the text stays unchanged.
                 RichEditControl1.HtmlText = RichEditControl1.HtmlText.Replace(RichEditControl1.HtmlText.Substring(RichEditControl1.HtmlText.IndexOf("#-#")), "")
             Catch ex As Exception
@@ -144,20 +144,20 @@ Partial Public Class MailViewer
             Try
 
                 Dim Bilder As New List(Of String)
-                Dim MailHTmlText As String = ""
+                Dim MailHtmlText As String = ""
 
 
-                Dim helper As New RichEditMailMessageExporter_MAPI(RichEditControl1, MailHTmlText, Bilder)
+                Dim helper As New RichEditMailMessageExporter_MAPI(RichEditControl1, MailHtmlText, Bilder)
 
                 helper.Export()
 
-                MailHTmlText = helper.html
+                MailHtmlText = helper.html
                 Bilder = helper.Anhänge
 
 
                 ' Placeholders are replaced again so that ones typed in by the user are filled as
                 ' well.
-                Dim HTMLcontent As String = email.ReplaceTextbausteine(MailHTmlText, CommandLineArgs(0))
+                Dim HTMLcontent As String = email.ReplaceTextbausteine(MailHtmlText, CommandLineArgs(0))
 
                 ' Drops the subject line from the body if the editor text still starts with it.
                 HTMLcontent = HTMLcontent.Replace(txtBetreff.Text + vbNewLine, "")
@@ -220,11 +220,11 @@ Partial Public Class MailViewer
         With RichEditControl1
             ' Only the first line is used. It becomes the subject, and every occurrence of it in
             ' the document is deleted.
-            Dim withNewLine = .Text.Split(vbCrLf).ToArray()
-            For Each fox As DevExpress.XtraRichEdit.API.Native.DocumentRange In .Document.FindAll(withNewLine(0), DevExpress.XtraRichEdit.API.Native.SearchOptions.None)
-                .Document.Delete(fox)
+            Dim zeilen = .Text.Split(vbCrLf)
+            For Each bereich As DevExpress.XtraRichEdit.API.Native.DocumentRange In .Document.FindAll(zeilen(0), DevExpress.XtraRichEdit.API.Native.SearchOptions.None)
+                .Document.Delete(bereich)
             Next
-            txtBetreff.Text = withNewLine(0)
+            txtBetreff.Text = zeilen(0)
         End With
     End Sub
 
