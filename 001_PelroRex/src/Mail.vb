@@ -19,12 +19,12 @@ Public Class Mail
 	''' </summary>
 	''' <param name="server">Der SMTP www Adresse.</param>
 	''' <param name="absender">Der Absender der Email.</param>
-	''' <param name="emfaenger">Die Empfänger Adresse der Email.</param>
+	''' <param name="empfaenger">Die Empfänger Adresse der Email.</param>
 	''' <param name="betreff">Der Betreff der Email.</param>
 	''' <param name="inhalt">Der Inhalt der Email.</param>
 	''' <param name="anhang">Eine Liste Anhang dateien</param>
 	''' <param name="ccAdresses">Einzelne Cc Emp</param>
-	Public Sub SendMail(server As String, absender As String, emfaenger As String(), betreff As String, inhalt As String,
+	Public Sub SendMail(server As String, absender As String, empfaenger As String(), betreff As String, inhalt As String,
 						anhang() As String,
 						Optional ccAdresses As String() = Nothing, Optional bccAdresses As String() = Nothing, Optional visuals As System.Collections.Generic.List(Of String) = Nothing)
 		Try
@@ -36,8 +36,8 @@ Public Class Mail
 
 			' The body is empty, not Nothing: Mono's SmtpClient sends a lone alternate view of a
 			' message without body as the body and drops its linked resources.
-			Dim m As New MailMessage(absender, emfaenger(0), betreff, "")
-			For Each item In emfaenger
+			Dim m As New MailMessage(absender, empfaenger(0), betreff, "")
+			For Each item In empfaenger
 				If m.To.Contains(New MailAddress(item)) = False Then
 					m.To.Add(New MailAddress(item))
 				End If
@@ -46,7 +46,7 @@ Public Class Mail
 			'CC
 			Try
 				For Each item In ccAdresses
-					m.CC.Add(New MailAddress((item)))
+					m.CC.Add(New MailAddress(item))
 				Next
 			Catch ex As Exception
 			End Try
@@ -54,7 +54,7 @@ Public Class Mail
 			'BCC
 			Try
 				For Each item In bccAdresses
-					m.Bcc.Add(New MailAddress((item)))
+					m.Bcc.Add(New MailAddress(item))
 				Next
 			Catch ex As Exception
 			End Try
@@ -114,18 +114,18 @@ Public Class Mail
 	Public Function ReplaceTextbausteine(ByVal MailVorlageText As String, ID As String) As String
 		log.Debug("SUBEINSPRUNG ReplaceTextbausteine")
 		Dim str As String = MailVorlageText
-		Dim Textbaustein__ As MatchCollection = Regex.Matches(str, "___.*?___")
+		Dim Textbausteine As MatchCollection = Regex.Matches(str, "___.*?___")
 
-		If Textbaustein__.Count > 0 Then
+		If Textbausteine.Count > 0 Then
 
-			Dim SQLTextbausteine__ As String = Nothing
+			Dim SQLTextbausteine As String = Nothing
 
 			' SQL Abfrage formatieren
-			For Anzahl_Textbausteine As Integer = 0 To Textbaustein__.Count - 1
-				If Anzahl_Textbausteine = Textbaustein__.Count - 1 Then
-					SQLTextbausteine__ &= Textbaustein__(Anzahl_Textbausteine).Value.Replace("___", "")
+			For i As Integer = 0 To Textbausteine.Count - 1
+				If i = Textbausteine.Count - 1 Then
+					SQLTextbausteine &= Textbausteine(i).Value.Replace("___", "")
 				Else
-					SQLTextbausteine__ &= Textbaustein__(Anzahl_Textbausteine).Value.Replace("___", "") & ","
+					SQLTextbausteine &= Textbausteine(i).Value.Replace("___", "") & ","
 				End If
 			Next
 
@@ -149,7 +149,7 @@ Public Class Mail
 															"LEFT JOIN Warengruppe ON (Warengruppe.Warengruppe = artikel.Warengruppe) " &
 															"LEFT OUTER JOIN dokument ON (dokument.auftrag = auftrag.auftrag) " &
 															"LEFT OUTER JOIN mandant on (mandant.mandant =auftrag.mandant) " &
-															"WHERE auftrag.auftrag ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine__), My.Settings.db_Connectionstring, My.Settings.db_art)
+															"WHERE auftrag.auftrag ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine), My.Settings.db_Connectionstring, My.Settings.db_art)
 						Case "MySQL"
 							daten = sql.SqlDt(String.Format("SELECT {2} FROM auftrag " &
 															"LEFT OUTER JOIN Adressen on (adressen.adresse = auftrag.adresse1) " &
@@ -158,7 +158,7 @@ Public Class Mail
 															"LEFT JOIN Warengruppe ON (Warengruppe.Warengruppe = artikel.Warengruppe) " &
 															"LEFT OUTER JOIN dokument ON (dokument.auftrag = auftrag.auftrag) " &
 															"LEFT OUTER JOIN mandant on (mandant.mandant =auftrag.mandant) " &
-															"WHERE auftrag.auftrag ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine__), My.Settings.db_Connectionstring, My.Settings.db_art)
+															"WHERE auftrag.auftrag ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine), My.Settings.db_Connectionstring, My.Settings.db_art)
 					End Select
 
 				Case "adressen"
@@ -167,26 +167,26 @@ Public Class Mail
 							daten = sql.SqlDt(String.Format("SELECT {2} FROM Adressen " &
 															"LEFT OUTER JOIN ansprechpartner ON (ansprechpartner.Adresse = adressen.adresse) " &
 															"LEFT OUTER JOIN mandant ON (mandant.mandant =adressen.mandant) " &
-															"WHERE adressen.adresse ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine__), My.Settings.db_Connectionstring, My.Settings.db_art)
+															"WHERE adressen.adresse ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine), My.Settings.db_Connectionstring, My.Settings.db_art)
 						Case "MySQL"
 							daten = sql.SqlDt(String.Format("SELECT {2} FROM Adressen " &
 															"LEFT OUTER JOIN ansprechpartner ON (ansprechpartner.Adresse = adressen.adresse) " &
 															"LEFT OUTER JOIN mandant ON (mandant.mandant =adressen.mandant) " &
-															"WHERE adressen.adresse ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine__), My.Settings.db_Connectionstring, My.Settings.db_art)
+															"WHERE adressen.adresse ={0};", idNummer, My.Settings.Mandant, SQLTextbausteine), My.Settings.db_Connectionstring, My.Settings.db_art)
 					End Select
 
 			End Select
 
 			If daten.Rows IsNot Nothing AndAlso daten.Rows.Count > 0 Then
 
-				For i = 0 To Textbaustein__.Count - 1
+				For i = 0 To Textbausteine.Count - 1
 					Try
 						Dim s As String = "[leer]"
 						If Not IsDBNull(daten.Rows(0).Item(i)) Then
 							s = daten.Rows(0).Item(i)
 						End If
 
-						str = str.Replace(Textbaustein__(i).Value, Trim(s))
+						str = str.Replace(Textbausteine(i).Value, Trim(s))
 					Catch ex As Exception
 					End Try
 				Next
@@ -216,7 +216,7 @@ Public Class Mail
 
 			If MailVorlageText IsNot Nothing Then
 				'Anhang für SmartEmail Mailing extrahieren
-				Dim gefundeneAnhaenge As New List(Of System.String)
+				Dim gefundeneAnhaenge As List(Of String)
 
 				gefundeneAnhaenge = Split(MailVorlageText.Substring(MailVorlageText.IndexOf("#-#")), vbNewLine).ToList
 
