@@ -15,12 +15,12 @@ Public Class RichEditMailMessageExporter_MAPI
     Public html As String
     Public Anhänge As New List(Of String)
     Dim imageId As Integer
-    ReadOnly tempFiles As String = Path.Combine(Path.GetTempPath())
+    ReadOnly tempFiles As String = Path.GetTempPath()
 
     Public Sub New(ByVal control As RichEditControl, ByRef html As String, ByVal anhänge As List(Of String))
         Guard.ArgumentNotNull(control, "control")
-        Guard.ArgumentNotNull(html, "mailItem")
-        Guard.ArgumentNotNull(anhänge, "anänge")
+        Guard.ArgumentNotNull(html, "html")
+        Guard.ArgumentNotNull(anhänge, "anhänge")
         Me.control = control
         Me.html = html
         ' The caller's list is kept, so saved picture paths are appended to it.
@@ -35,9 +35,8 @@ Public Class RichEditMailMessageExporter_MAPI
         AddHandler control.BeforeExport, AddressOf OnBeforeExport
         ' Passing Me as URI provider makes the exporter call CreateImageUri once per embedded
         ' picture.
-        Dim htmlText As String = DirectCast(control.Document, SubDocument).GetHtmlText(DirectCast(control.Document, SubDocument).Range, Me)
+        html = control.Document.GetHtmlText(control.Document.Range, Me)
         RemoveHandler control.BeforeExport, AddressOf OnBeforeExport
-        html = htmlText
     End Sub
 
     Private Sub OnBeforeExport(sender As Object, e As BeforeExportEventArgs)
