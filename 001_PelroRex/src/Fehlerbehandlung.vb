@@ -126,7 +126,7 @@ Public Module Fehlerbehandlung
             Me.IsSingleInstance = True
         End Sub
 
-        Private Sub this_StartupNextInstance(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs) Handles Me.StartupNextInstance
+        Private Sub SingleInstanceController_StartupNextInstance(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs) Handles Me.StartupNextInstance
             ' A later launch whose last argument is "close" ends the running instance instead of
             ' sending.
             If e.CommandLine.Last = "close" Then
