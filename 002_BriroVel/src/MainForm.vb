@@ -6,20 +6,20 @@ Imports TwainLib.TwainOperations
 ''' </summary>
 Public Class MainForm
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
             'Scanner vorbelegen
             If My.Settings.scan = "" Then 'Wenn kein Scanner hinterlegt ist->vorbelegen
                 ScannerWaehlen()
             End If
-            Dim Arv As String = AppconfigHelper.ReadConfigValue("Archivpfad")
-            If Arv = "" Then
-                Arv = Path.Combine(Application.StartupPath, "Dokumente")
-                If Directory.Exists(Arv) = False Then Directory.CreateDirectory(Arv)
-                AppconfigHelper.WriteConfigValue("Archivpfad", Arv)
+            Dim archivpfad As String = AppconfigHelper.ReadConfigValue("Archivpfad")
+            If archivpfad = "" Then
+                archivpfad = Path.Combine(Application.StartupPath, "Dokumente")
+                If Directory.Exists(archivpfad) = False Then Directory.CreateDirectory(archivpfad)
+                AppconfigHelper.WriteConfigValue("Archivpfad", archivpfad)
             End If
-            TextBox1.Text = Arv
-            Dim ParameterListe As String() = Environment.GetCommandLineArgs.ToArray
+            TextBox1.Text = archivpfad
+            Dim ParameterListe As String() = Environment.GetCommandLineArgs
             ' Index 0 is the program path, so more than one entry means at least one argument was
             ' passed.
             If ParameterListe.Length > 1 Then
@@ -27,11 +27,11 @@ Public Class MainForm
                 Dim txt As String = String.Join(Environment.NewLine, Result)
                 ' The list file is named from the first argument and lies next to the program,
                 ' e.g. argument "A1" gives A1.txt.
-                Dim Pa As String = Path.Combine(Application.StartupPath, ParameterListe(1) & ".txt")
-                If File.Exists(Pa) Then File.Delete(Pa)
+                Dim listenDatei As String = Path.Combine(Application.StartupPath, ParameterListe(1) & ".txt")
+                If File.Exists(listenDatei) Then File.Delete(listenDatei)
                 ' Encoding.UTF8 writes a byte order mark. If no scanner is available, the file is
                 ' written empty.
-                File.WriteAllText(Pa, txt, System.Text.Encoding.UTF8)
+                File.WriteAllText(listenDatei, txt, System.Text.Encoding.UTF8)
                 ' Closing during Load ends the run before the form is shown.
                 Me.Close()
             End If
@@ -46,10 +46,10 @@ Public Class MainForm
         Else
             Dim images As List(Of String) = ScanImages(".jpg", True, My.Settings.scan)
             'Ergebnis in Archivpfad ablegen
-            Dim Exportpath As String = AppconfigHelper.ReadConfigValue("Archivpfad")
-            If Directory.Exists(Exportpath) = False Then MessageBox.Show($"Pfad für Dokumentenablage ist nicht erreichbar:{Environment.NewLine}{Exportpath}", "Pfad nicht erreichbar", MessageBoxButtons.OK, MessageBoxIcon.Error) : Return Ergebnis.ToArray
+            Dim archivpfad As String = AppconfigHelper.ReadConfigValue("Archivpfad")
+            If Directory.Exists(archivpfad) = False Then MessageBox.Show($"Pfad für Dokumentenablage ist nicht erreichbar:{Environment.NewLine}{archivpfad}", "Pfad nicht erreichbar", MessageBoxButtons.OK, MessageBoxIcon.Error) : Return Ergebnis.ToArray
             For Each img In images
-                Dim exportPfad As String = Path.Combine(Exportpath, Path.GetFileName(img))
+                Dim exportPfad As String = Path.Combine(archivpfad, Path.GetFileName(img))
                 ' Without overwrite, File.Copy throws if a file of that name is already in the
                 ' archive, and the remaining pages are not copied.
                 File.Copy(img, exportPfad)
@@ -86,7 +86,7 @@ Public Class MainForm
     ''' <summary>
     ''' Es soll ein Ordner für den Export der Dateien festgelegt werden
     ''' </summary>
-    Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If fbd.ShowDialog() = DialogResult.OK Then
             Dim ReturnDir As String = fbd.SelectedPath
             AppconfigHelper.WriteConfigValue("Archivpfad", ReturnDir)
